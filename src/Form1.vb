@@ -18,6 +18,9 @@ Public Class Form1
     ''' </summary>
     Dim LastRow As Integer = -1
 
+    Dim JKDGV_Dokumenty As JKDGV_Class
+    Dim JKDGV_Pozycje As JKDGV_Class
+
     Sub New()
 
         ' This call is required by the designer.
