@@ -43,14 +43,15 @@ Public Class JKDGV_Class
         DGV.ContextMenuStrip.Items.Add(TSMI_Edycja)
         AddHandler TSMI_Edycja.Click, Sub() CheckBox_EditOnGrid.Checked = Not CheckBox_EditOnGrid.Checked
 
-        DGV.DataSource = BS
         Odswiez_DGV(True, Zrodlo_, False)
 
     End Sub
 
     Public Sub Odswiez_DGV(Zachowaj_Pozycje As Boolean, Zrodlo_ As Object, Czy_Filtr As Boolean)
         Zrodlo = Zrodlo_
+        DGV.DataSource = Nothing
         BS.DataSource = Zrodlo
+        DGV.DataSource = BS
         If DGV.Columns.Contains("Pozycje") Then DGV.Columns("Pozycje").Visible = False
         Ustaw_EnabledAfterCheck()
     End Sub
