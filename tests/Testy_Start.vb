@@ -20,3 +20,31 @@ Public Class Testy_Start
     End Sub
 
 End Class
+
+Public Class Testy_Firmy
+
+    <Fact>
+    Sub Wybor_firmy_laczy_z_jej_baza_i_przygotowuje_tabele()
+        Using F = Nowy_Form1(2)
+            Assert.Equal("CDN_FIRMA_2", Module_JK_Tabele.Connection_Baza.Database)
+            Assert.True(File.Exists(Path.Combine(Folder, "CDN_FIRMA_2.db")))
+            Tabela_WykonajPolecenie_Baza_Command.CommandText = "SELECT COUNT(*) FROM JK_STAT WHERE Typ IN (SELECT Przeczytany FROM JK_Komunikaty)"
+            Assert.Equal(0, CInt(Tabela_WykonajPolecenie_Baza_Command.ExecuteScalar))
+        End Using
+    End Sub
+
+    <Fact>
+    Sub Nieprzeczytany_komunikat_pokazany_raz()
+        Using F = Nowy_Form1(2)
+            Tabeal_Komunikaty("Nowa wersja programu")
+            Dim Przed As Integer = Dialogi
+            F.TSCB_Wielofirmowosc.SelectedIndex = 0
+            F.TSCB_Wielofirmowosc.SelectedIndex = 1
+            Assert.Equal(Przed + 1, Dialogi)
+            F.TSCB_Wielofirmowosc.SelectedIndex = 0
+            F.TSCB_Wielofirmowosc.SelectedIndex = 1
+            Assert.Equal(Przed + 1, Dialogi)
+        End Using
+    End Sub
+
+End Class
