@@ -21,7 +21,7 @@ Public Module Module_JK_Tabele
         MyApp_Par_Dodatkowe.AddNew("Logowanie Windows", "Nie", "Połączenie", JK_Struktury.MyApp_Par_Dodatkowe_Class.Par_Dodatkowy.MyApp_Par_Dodatkowe_Enum_Typ_Elementow.Lista_Wyboru, {"Tak", "Nie"})
         MyApp_Par_Dodatkowe.AddNew("Użytkownik SQL", "sa", "Połączenie")
         MyApp_Par_Dodatkowe.AddNew("Hasło SQL", "", "Połączenie")
-        MyApp_Par_Dodatkowe.AddNew("Timeout SQL", "30", "Połączenie")
+        MyApp_Par_Dodatkowe.AddNew("Timeout SQL", "15", "Połączenie")
         MyApp_Par_Dodatkowe.AddNew("Operator Optima", "ADMIN", "Połączenie")
         MyApp_Par_Dodatkowe.AddNew("Hasło operatora Optima", "", "Połączenie")
 
