@@ -33,6 +33,9 @@ Public Class JKDGV_Class
         CheckBox_EditOnGrid = CheckBox_EditOnGrid_
         Button_Odswiez = Button_Odswiez_
 
+        ' Rows tall enough for their text: Mono draws none in a lower row.
+        DGV.RowTemplate.Height = Math.Max(DGV.RowTemplate.Height, DGV.Font.Height + 6)
+
         CheckBox_AutoSzukanie.Checked = (Rejestr_Odczytaj("Auto szukanie", False).ToString <> "0")
 
         If DataSource_Type = DataSource_Type_Enum.Plik_JPK_MAG_Dokumenty Then DGV.Columns.Add(New DataGridViewCheckBoxColumn With {.Name = Kolumna_Zaznacz, .HeaderText = "", .Width = 25})
