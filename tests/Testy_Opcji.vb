@@ -13,6 +13,18 @@ Public Class Testy_Opcji
     End Sub
 
     <Fact>
+    Sub Auto_szukanie_zapamietane_do_nastepnego_startu()
+        Using F = Nowy_Form1(1)
+            F.CheckBox_AutoSzukanie.Checked = False
+        End Using
+        Using F = Nowy_Form1(1)
+            Assert.False(F.CheckBox_AutoSzukanie.Checked)
+            F.CheckBox_AutoSzukanie.Checked = True
+            Assert.Equal("1", Rejestr_Odczytaj("Auto szukanie", False))
+        End Using
+    End Sub
+
+    <Fact>
     Sub AddNew_zapisuje_domyslna_tylko_gdy_brak_wartosci()
         Przygotuj()
         MyApp_Par_Dodatkowe.AddNew("Test AddNew", "domyślna", "Testy")

@@ -27,6 +27,19 @@ Public Class Testy_Pliku
     End Sub
 
     <Fact>
+    Sub Bez_pliku_danych_firmy_logowanie_do_Optimy_zawodzi()
+        Using F = Nowy_Form1(2)
+            File.Move("FIRMA_2.xml", "FIRMA_2.bak")
+            Dim Przed As Integer = Dialogi
+            Wczytaj(Przyklad)
+            File.Move("FIRMA_2.bak", "FIRMA_2.xml")
+            Assert.Equal(Przed + 1, Dialogi)
+            Assert.Contains("Błąd logowania do Optimy!", _Form_Status.RichTextBox_Opis.Text)
+            Assert.False(F.DGV_Dokumenty.Visible)
+        End Using
+    End Sub
+
+    <Fact>
     Sub Pola_kazdego_typu_i_pozycje_wedlug_numeru()
         Dim P As New Plik_JPK_MAG_Class
         Assert.Equal("OK", P.Wczytaj_JPK_MAG(Przyklad, "tns", "etd"))
