@@ -242,6 +242,8 @@ Public Class Form1
 
         JKDGV_Pozycje.Usun_Filtry_DGV()
         JKDGV_Pozycje.Odswiez_DGV(True, pPlik_JPK_MAG_Class.Pozycje_v01(Nothing), False)
+        ' All items are shown now, so the next row chosen reloads them, even the current one.
+        LastRow = -1
 
         Odblokuj_Panele()
 
@@ -279,6 +281,7 @@ Public Class Form1
 
         Catch ex As Exception
 
+            TS_ProgressBar.Visible = False
             oo()
 
         End Try
@@ -352,7 +355,7 @@ Public Class Form1
                         Dim Kontrahent As CDNHeal.Kontrahent = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item(" Knt_KntID = 1 ")
 
                         EwidencjaDodatkowa.PodmiotTyp = Kontrahent.PodmiotTyp
-                        EwidencjaDodatkowa.PodmiotTyp = Kontrahent.ID
+                        EwidencjaDodatkowa.PodmiotID = Kontrahent.ID
 
                         EwidencjaDodatkowa.Podmiot = Kontrahent
                         EwidencjaDodatkowa.NipE = Kontrahent.NipE
@@ -440,7 +443,7 @@ Public Class Form1
 
                         End If
 
-                        EwidencjaDodatkowa.DodatkowyOpis = "opisssssss " & (eDokument_.DokumentPowiazany & " " & Format(eDokument_.DokumentPowiazanyData, "yyyy-MM-dd")).Trim
+                        EwidencjaDodatkowa.DodatkowyOpis = (eDokument_.DokumentPowiazany & " " & Format(eDokument_.DokumentPowiazanyData, "yyyy-MM-dd")).Trim
 
                         If ParZapisz_Pozycje_Dokumentu_Do_Notatki_Dokumentu Then
 
@@ -467,6 +470,7 @@ Public Class Form1
                         EwidencjaDodatkowa.KwotaRazem = eDokument_.Wartosc
 
                         Dim Duplikaty As String = EwidencjaDodatkowa.SprawdzDuplikatEwidencji(1)
+                        If Duplikaty <> "" Then Throw New Exception("Dokument był już zaimportowany (EDK: " & Duplikaty & ")")
 
                         JK_OPT_Sesja.Save()
 
@@ -582,6 +586,14 @@ Public Class Form1
                 LastRow = DGV_Dokumenty.SelectedCells(0).RowIndex
             End If
         End If
+
+    End Sub
+
+    Private Sub DGV_Dokumenty_Sorted(sender As Object, e As EventArgs) Handles DGV_Dokumenty.Sorted
+
+        ' Sorting moves other documents under the same row index.
+        LastRow = -1
+        DGV_Dokumenty_SelectionChanged(sender, e)
 
     End Sub
 

@@ -45,7 +45,7 @@ Public Class Testy_Importu
             Dim E = D.Tables("EwidencjeDodatkowe").Rows.Cast(Of DataRow)
             Assert.Equal({"[WZ] WZ 1/2024", "[RW] ***BRAK NUMERU***", "[MM] MM 1/2024"}, E.Select(Function(R) R("NumerObcy")))
             Assert.Equal({"", "", "SPRZEDAŻ"}, E.Select(Function(R) R("Kategoria").ToString))
-            Assert.Equal("opisssssss FS 7/2024 2024-03-15", E(0)("DodatkowyOpis"))
+            Assert.Equal("FS 7/2024 2024-03-15", E(0)("DodatkowyOpis"))
             Assert.Empty(D.Tables("KwotyDodatkowe").Rows)
             Assert.Contains("Błąd generowania zapisu EDK!", _Form_Status.RichTextBox_Opis.Text)
         End Using

@@ -113,7 +113,7 @@ Namespace CDNRVAT
     Public Class EwidencjaDodatkowa
         Friend Sesja As CDNBase.AdoSession
         Public Podmiot, Kategoria As Object
-        Public PodmiotTyp, Typ, Platnosci As Integer
+        Public PodmiotTyp, PodmiotID, Typ, Platnosci As Integer
         Public NipE, Nazwa1, Nazwa2, Nazwa3, NumerObcy, MagazynZrodlowy, MagazynDocelowy, Rejestr, DodatkowyOpis As String
         Public DataDok, DataOpe As Date
         Public KwotaRazem As Decimal
