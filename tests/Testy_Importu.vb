@@ -1,5 +1,10 @@
 Public Class Testy_Importu
 
+    ' The environment first: its start clears the registry that the tests below write.
+    Sub New()
+        Przygotuj()
+    End Sub
+
     Function Importuj(Firma As Integer) As DataSet
         Form.Button_Importuj_do_OPT.PerformClick()
         Return Zapisy(Firma)
