@@ -157,7 +157,7 @@ Public Class Form1
         ' Lets the hidden grids and status text repaint before the blocking login and file read.
         Application.DoEvents()
 
-        Dim Par_Str As String
+        Dim Par_Tns_Str As String
         Dim Par_Etd_Str As String
 
         JK_OPT_Czy_Wymagany_Klucz_Partnerski = False
@@ -170,9 +170,9 @@ Public Class Form1
             ' not bring it back.
             pPlik_JPK_MAG_Class = Nothing
 
-            Par_Etd_Str = Rejestr_Odczytaj("Przedrostek tns", False).ToString.Trim
+            Par_Tns_Str = Rejestr_Odczytaj("Przedrostek tns", False).ToString.Trim
 
-            Par_Str = Rejestr_Odczytaj("Przedrostek etd", False).ToString.Trim
+            Par_Etd_Str = Rejestr_Odczytaj("Przedrostek etd", False).ToString.Trim
 
             ' Code page 65001 is UTF-8. The file is always decoded as UTF-8, whatever its XML
             ' declaration says.
@@ -205,7 +205,7 @@ Public Class Form1
 
                 myStreamReader.Close()
 
-                Dim B As String = pPlik_JPK_MAG_Class.Wczytaj_JPK_MAG(jpk_mag_xml, Par_Etd_Str, Par_Str)
+                Dim B As String = pPlik_JPK_MAG_Class.Wczytaj_JPK_MAG(jpk_mag_xml, Par_Tns_Str, Par_Etd_Str)
 
                 ' The loader returns "OK" on success (compared trimmed and case-insensitively).
                 ' Any other text is treated as the error message shown to the user.
