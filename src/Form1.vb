@@ -205,11 +205,11 @@ Public Class Form1
 
                 myStreamReader.Close()
 
-                Dim B As String = pPlik_JPK_MAG_Class.Wczytaj_JPK_MAG(jpk_mag_xml, Par_Tns_Str, Par_Etd_Str)
+                Dim Wynik As String = pPlik_JPK_MAG_Class.Wczytaj_JPK_MAG(jpk_mag_xml, Par_Tns_Str, Par_Etd_Str)
 
                 ' The loader returns "OK" on success (compared trimmed and case-insensitively).
                 ' Any other text is treated as the error message shown to the user.
-                If B.Trim.ToUpper = "OK" Then
+                If Wynik.Trim.ToUpper = "OK" Then
 
                     GroupBox_Co_Importujesz.Enabled = True
                     Application.DoEvents()
@@ -221,9 +221,9 @@ Public Class Form1
 
                 Else
                     GroupBox_Co_Importujesz.Enabled = False
-                    JK_Komunikat(JK_Funkcje_Graficzne._Tlo.Czerwone, JK_Funkcje_Graficzne._Ikona.Blad, "", "|Błąd wczytywania pliku JKP_MAG!|" & "|" & B, "",
+                    JK_Komunikat(JK_Funkcje_Graficzne._Tlo.Czerwone, JK_Funkcje_Graficzne._Ikona.Blad, "", "|Błąd wczytywania pliku JKP_MAG!|" & "|" & Wynik, "",
                                  JK_Funkcje_Graficzne._Button_Ikona.OK, "", JK_Funkcje_Graficzne._Button_Ikona.Brak, True, -1, DialogResult.OK, -1, "", JK_Funkcje_Graficzne._Button_Ikona.Brak, Nothing)
-                    Form_Status_Dodaj_Opis("#CBłąd wczytywania pliku JKP_MAG! " & B, False, "", False, False)
+                    Form_Status_Dodaj_Opis("#CBłąd wczytywania pliku JKP_MAG! " & Wynik, False, "", False, False)
                 End If
 
             End If
@@ -297,7 +297,6 @@ Public Class Form1
 
         If Ile_kaz_raz > 0 Then
 
-            Dim Par_Str As String
             Dim Par_MM_Str As String
             Dim Par_RW_Str As String
             Dim Par_PZ_Str As String
@@ -314,9 +313,7 @@ Public Class Form1
             Par_MM_Str = Rejestr_Odczytaj("Kod kategorii dla dokumentów MM", False).ToString.Trim.ToUpper
 
             Dim Par_Zapisz_Pozycje_Dokumentu_Do_Kwot_Dodatkowych As Boolean = IIf(Rejestr_Odczytaj("Zapisz pozycje dokumentu do Kwot Dodatkowych", False).ToString.Trim = "Tak", True, False)
-            Dim ParZapisz_Pozycje_Dokumentu_Do_Notatki_Dokumentu As Boolean = IIf(Rejestr_Odczytaj("Zapisz pozycje dokumentu do Notatki dokumentu", False).ToString.Trim = "Tak", True, False)
-
-            Dim IL_Edk As Integer = 0
+            Dim Par_Zapisz_Pozycje_Dokumentu_Do_Notatki_Dokumentu As Boolean = IIf(Rejestr_Odczytaj("Zapisz pozycje dokumentu do Notatki dokumentu", False).ToString.Trim = "Tak", True, False)
 
             Dim KwotyDodatkowe As New CDNBase.ClientCollectionClass
             Dim KwotaDodatkowa As New CDNRVAT.KwotaDodatkowaClass
@@ -445,7 +442,7 @@ Public Class Form1
 
                         EwidencjaDodatkowa.DodatkowyOpis = (eDokument_.DokumentPowiazany & " " & Format(eDokument_.DokumentPowiazanyData, "yyyy-MM-dd")).Trim
 
-                        If ParZapisz_Pozycje_Dokumentu_Do_Notatki_Dokumentu Then
+                        If Par_Zapisz_Pozycje_Dokumentu_Do_Notatki_Dokumentu Then
 
                             If Not IsNothing(eDokument_.Pozycje) Then
 
