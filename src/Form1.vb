@@ -174,14 +174,9 @@ Public Class Form1
 
             Par_Etd_Str = Rejestr_Odczytaj("Przedrostek etd", False).ToString.Trim
 
-            ' Code page 65001 is UTF-8. The file is always decoded as UTF-8, whatever its XML
-            ' declaration says.
-            Dim my_Encoding As System.Text.Encoding = System.Text.Encoding.GetEncoding(65001)
-
-            Dim my_Filter As String = "Plik XML|*.xml"
             Dim myFileName As String = "*.xml"
 
-            OpenFileDialog1.Filter = my_Filter
+            OpenFileDialog1.Filter = "Plik XML|*.xml"
             OpenFileDialog1.FileName = myFileName
             OpenFileDialog1.ShowDialog()
 
@@ -193,7 +188,8 @@ Public Class Form1
 
                 Form_Status_Dodaj_Opis("#SWczytywanie pliku danych...", False, "", False, False)
 
-                Dim myStreamReader As StreamReader = New StreamReader(OpenFileDialog1.FileName, my_Encoding)
+                ' The file is always decoded as UTF-8, whatever its XML declaration says.
+                Dim myStreamReader As StreamReader = New StreamReader(OpenFileDialog1.FileName, System.Text.Encoding.UTF8)
 
                 Dim jpk_mag_xml As String = myStreamReader.ReadToEnd()
 
@@ -318,11 +314,9 @@ Public Class Form1
             Dim KwotyDodatkowe As New CDNBase.ClientCollectionClass
             Dim KwotaDodatkowa As New CDNRVAT.KwotaDodatkowaClass
 
-            Dim Ile_Wybranych As System.Collections.Generic.Dictionary(Of Integer, JKDGV_Class.JK_Dictionary_DataGridViewRow.DataGridViewRow_DataRow_Class) = JKDGV_Dokumenty.GetChecked_Dictionary()
-
             Dim Wersja_Ile_Edk As Integer = 0
 
-            For Each keyValue As KeyValuePair(Of Integer, JKDGV_Class.JK_Dictionary_DataGridViewRow.DataGridViewRow_DataRow_Class) In Ile_Wybranych
+            For Each keyValue As KeyValuePair(Of Integer, JKDGV_Class.JK_Dictionary_DataGridViewRow.DataGridViewRow_DataRow_Class) In JKDGV_Dokumenty.GetChecked_Dictionary()
                 ' The limit check runs before each document, so an import can stop partway through
                 ' the checked set.
                 If _Czy_Wersja_Ograniczona_Przekroczona(True) Then Exit For
@@ -530,9 +524,9 @@ Public Class Form1
         Rejestr_Zapisz("Auto szukanie", IIf(CheckBox_AutoSzukanie.Checked, "1", "0"), False)
 
         If CheckBox_AutoSzukanie.Checked Then
-            CheckBox_AutoSzukanie.Image = My.Resources.Resources.CheckBox_Checked_16x16
+            CheckBox_AutoSzukanie.Image = My.Resources.CheckBox_Checked_16x16
         Else
-            CheckBox_AutoSzukanie.Image = My.Resources.Resources.CheckBox_UnChecked_16x16
+            CheckBox_AutoSzukanie.Image = My.Resources.CheckBox_UnChecked_16x16
         End If
 
     End Sub
